@@ -7,6 +7,11 @@ Option Explicit On
 Public Class clsLector
     'Estados del puerto	
     Dim StatePort As Integer = 0
+    'Valores de StatePort que ve el formulario
+    Public Enum PortState
+        Scanning = 1
+        NotScanning = 2
+    End Enum
     'Thread en el que estará el puerto constantemente leyendo
     Dim thrReading As New Threading.Thread(AddressOf thrTask)
     'Variables globales
