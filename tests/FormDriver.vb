@@ -46,6 +46,12 @@ Public Class FormDriver
         Return done()
     End Function
 
+    ''' <summary>The form's database connection (clsDatos.sqlConn).</summary>
+    Public Function Connection() As SqlClient.SqlConnection
+        Dim datos = Frm.GetType().GetField("clsConn", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Frm)
+        Return datos.GetType().GetField("sqlConn", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(datos)
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Frm.Close()
         tmrBoxes.Dispose()
