@@ -14,8 +14,8 @@ Public Class SqlServerFixture
 
     Public Sub New()
         Directory.CreateDirectory(Path.GetDirectoryName(Table))
-        File.WriteAllText(Table, "codigo" & vbTab & "descripcion" & vbTab & "portada:varbinary" & vbTab & "codinterno" &
-                          vbTab & "isbn" & vbTab & "autor" & vbTab & "titulo" & vbTab & "precio" & vbLf)
+        File.WriteAllText(Table, String.Join(vbTab, "codigo", "descripcion", "portada:varbinary", "codinterno", "isbn",
+                                             "autor", "titulo", "precio") & vbLf)
         server = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SqlServer.exe") &
                                                     """ """ & Folder & """") With {.UseShellExecute = False})
         Dim limit = Date.Now.AddSeconds(30)
@@ -28,6 +28,14 @@ Public Class SqlServerFixture
                 Threading.Thread.Sleep(100)
             End Try
         Loop
+    End Sub
+
+    ''' <summary>Adds a row to tablaprueba, with a blank cover of the given width beside it.</summary>
+    Public Sub AddItem(codigo As String, description As String, coverWidth As Integer, ParamArray rest() As String)
+        Using cover As New Bitmap(coverWidth, 1)
+            cover.Save(Path.Combine(Path.GetDirectoryName(Table), coverWidth & ".png"), Imaging.ImageFormat.Png)
+        End Using
+        File.AppendAllText(Table, String.Join(vbTab, {codigo, description, coverWidth & ".png"}.Concat(rest)) & vbLf)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
