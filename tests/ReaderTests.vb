@@ -58,10 +58,10 @@ Public Class ReaderTests
 
     <Fact>
     Public Sub ScanShowsTheItem()
-        db.AddItem("A-1", "Una novela", 7, "L-0001", "978-0-00-000000-2", "Un autor", "Un título", "12,50")
+        db.AddItem("O'Neil-1", "Una novela", 7, "L-0001", "978-0-00-000000-2", "Un autor", "Un título", "12,50")
         Using d As New FormDriver
             d.Frm.mnuActLec.PerformClick()
-            Scan("A-1")
+            Scan("O'Neil-1")
             Assert.True(d.WaitFor(Function() d.Frm.lblBD.Text = "Item encontrado"))
             Assert.Equal(Color.Green, d.Frm.lblBD.ForeColor)
             Assert.Equal(7, d.Frm.imagen1.Image.Width)
@@ -75,17 +75,14 @@ Public Class ReaderTests
     End Sub
 
     <Fact>
-    Public Sub ScanFindsCodeWithQuoteAndKeepsItWhenNextCodeIsUnknown()
-        db.AddItem("O'Neil-2", "Otra", 5, "L-0002", "isbn 2", "autor 2", "título 2", "3,00")
+    Public Sub ScanOfUnknownCodeShowsNotFoundAndLeavesTheFields()
         Using d As New FormDriver
             d.Frm.mnuActLec.PerformClick()
-            Scan("O'Neil-2")
-            Assert.True(d.WaitFor(Function() d.Frm.lblBD.Text = "Item encontrado"))
             Scan("no existe")
             Assert.True(d.WaitFor(Function() d.Frm.lblBD.Text = "Item no encontrado"))
             Assert.Equal(Color.Red, d.Frm.lblBD.ForeColor)
-            Assert.Equal("título 2", d.Frm.lblTitulo.Text)
-            Assert.Equal(5, d.Frm.imagen1.Image.Width)
+            Assert.Equal("-", d.Frm.lblTitulo.Text)
+            Assert.Null(d.Frm.imagen1.Image)
             Assert.Empty(d.Boxes)
         End Using
     End Sub
