@@ -1,8 +1,8 @@
 Option Explicit On
 
 ''' <summary>
-''' StatePort holds 0 before the first start, 1 while the port is open and read, and 2 while it is
-''' closed but the thread is alive.
+''' StatePort holds 0 until the port first opens, 1 while the port is open and read, and 2 while
+''' it is closed but the thread is alive.
 ''' </summary>
 Public Class clsLector
     'Estados del puerto	
@@ -51,10 +51,12 @@ Public Class clsLector
             'lectura. Si estaba encendido entonces lo apaga y si estaba pausado
             'vuelve a encenderlo sin necesidad de lanzar nuevamente el thread
             If StatePort = 0 Then
-                ' A thread can only be started once, so from state 2 the port is reopened without
-                ' starting it again.
-                thrReading.Start()
-                If (OpenPort(strCOM)) = 1 Then StatePort = 1
+                ' A thread can only be started once: it starts with the first port that opens, and
+                ' from state 2 the port is reopened without starting it again.
+                If (OpenPort(strCOM)) = 1 Then
+                    StatePort = 1
+                    thrReading.Start()
+                End If
             ElseIf StatePort = 1 Then
                 ClosePort()
                 StatePort = 2

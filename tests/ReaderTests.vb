@@ -16,8 +16,12 @@ Public Class ReaderTests
     Public Sub New(db As SqlServerFixture)
         Me.db = db
         Directory.CreateDirectory(Path.GetDirectoryName(port))
-        Process.Start("mkfifo", """" & port & """").WaitForExit()
+        MakePort()
         Environment.CurrentDirectory = Path.GetDirectoryName(port)
+    End Sub
+
+    Private Sub MakePort()
+        Process.Start("mkfifo", """" & port & """").WaitForExit()
     End Sub
 
     ''' <summary>Whether this process holds COM1 open.</summary>
@@ -46,13 +50,18 @@ Public Class ReaderTests
     End Sub
 
     <Fact>
-    Public Sub ActivarLectorKeepsLabelAndMenuWhenPortCannotOpen()
+    Public Sub ActivarLectorKeepsLabelAndMenuWhenPortCannotOpenAndOpensItOnceItCan()
         File.Delete(port)
         Using d As New FormDriver
             d.Frm.mnuActLec.PerformClick()
             Assert.Equal("Lector desactivado", d.Frm.lblCom.Text)
             Assert.Equal(Color.Red, d.Frm.lblCom.ForeColor)
             Assert.Equal("Activar Lector", d.Frm.mnuActLec.Text)
+
+            MakePort()
+            d.Frm.mnuActLec.PerformClick()
+            Assert.True(PortOpen())
+            Assert.Equal("Lector Activado", d.Frm.lblCom.Text)
         End Using
     End Sub
 
