@@ -86,10 +86,11 @@ Public Class frmSQLtest
     'rutina usada para convertir el arreglo de bytes en imagen
     Function ByteArrayToImage(ByVal bytImgData() As Byte, ByVal length As Integer) As Image
         Dim bytImgStream As New MemoryStream(bytImgData)
-        Dim bmp As New Bitmap(bytImgStream)
-        ' Going through an HBITMAP gives an image that no longer depends on bytImgStream, which
-        ' GDI+ needs open for the whole life of a stream-based Bitmap.
-        Return Image.FromHbitmap(bmp.GetHbitmap())
+        Using bmp As New Bitmap(bytImgStream)
+            ' A copy gives an image that no longer depends on bytImgStream, which GDI+ needs open
+            ' for the whole life of a stream-based Bitmap.
+            Return New Bitmap(bmp)
+        End Using
     End Function
 
     ''' <summary>

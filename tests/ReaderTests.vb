@@ -97,6 +97,23 @@ Public Class ReaderTests
     End Sub
 
     <Fact>
+    Public Sub CoverConversionLeavesNoNativeCopyBehind()
+        Dim png As New MemoryStream
+        Using cover As New Bitmap(1000, 1000)
+            cover.Save(png, Imaging.ImageFormat.Png)
+        End Using
+        Using frm As New vbADOdemo.frmSQLtest
+            Dim before = Process.GetCurrentProcess().WorkingSet64
+            For i = 1 To 50
+                frm.ByteArrayToImage(png.ToArray(), CInt(png.Length)).Dispose()
+            Next
+            GC.Collect()
+            GC.WaitForPendingFinalizers()
+            Assert.True(Process.GetCurrentProcess().WorkingSet64 - before < 100000000)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ClosingSwitchesReaderOffOnlyWhenOnAndClosesConnection()
         For Each scanning In {False, True}
             Dim d As New FormDriver
