@@ -166,7 +166,7 @@ Public Class frmSQLtest
         Catch
             ' Fields written before the failure keep their new values.
             MsgBox(Err.Description)
-            myReader.Close()
+            If myReader IsNot Nothing Then myReader.Close()
         End Try
     End Sub
 

@@ -114,6 +114,22 @@ Public Class ReaderTests
     End Sub
 
     <Fact>
+    Public Sub ScanWithoutConnectionShowsTheErrorAndReadsTheNextCode()
+        Using d As New FormDriver
+            d.Frm.mnuActLec.PerformClick()
+            d.Answer = "nohost.invalid"
+            d.Frm.mnuServCh.PerformClick()
+            Dim shown = d.Boxes.Count
+            Scan("no existe")
+            Assert.True(d.WaitFor(Function() d.Boxes.Count > shown))
+            d.Answer = "localhost"
+            d.Frm.mnuServCh.PerformClick()
+            Scan("no existe")
+            Assert.True(d.WaitFor(Function() d.Frm.lblBD.Text = "Item no encontrado"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ClosingSwitchesReaderOffOnlyWhenOnAndClosesConnection()
         For Each scanning In {False, True}
             Dim d As New FormDriver
