@@ -1,8 +1,8 @@
 Option Explicit On
 
 ''' <summary>
-''' StatePort holds 0 until the port first opens, 1 while the port is open and read, and 2 while
-''' it is closed but the thread is alive.
+''' StatePort holds 0 until the port first opens, Scanning while the port is open and read, and
+''' NotScanning while it is closed but the thread is alive.
 ''' </summary>
 Public Class clsLector
     'Estados del puerto	
@@ -27,7 +27,7 @@ Public Class clsLector
             State = StatePort
         End Get
     End Property
-    'Devuelve la última lectura (Tiene que coincidir con el evento NewReadings)
+    'Devuelve la última lectura (Tiene que coincidir con el evento NewReading)
     Public ReadOnly Property LastReading() As String
         Get
             ' Reading clears the buffer, so a second read returns "" until more text arrives.
@@ -52,16 +52,16 @@ Public Class clsLector
             'vuelve a encenderlo sin necesidad de lanzar nuevamente el thread
             If StatePort = 0 Then
                 ' A thread can only be started once: it starts with the first port that opens, and
-                ' from state 2 the port is reopened without starting it again.
+                ' from NotScanning the port is reopened without starting it again.
                 If (OpenPort(strCOM)) = 1 Then
-                    StatePort = 1
+                    StatePort = PortState.Scanning
                     thrReading.Start()
                 End If
-            ElseIf StatePort = 1 Then
+            ElseIf StatePort = PortState.Scanning Then
                 ClosePort()
-                StatePort = 2
-            ElseIf StatePort = 2 Then
-                If (OpenPort(strCOM)) = 1 Then StatePort = 1
+                StatePort = PortState.NotScanning
+            ElseIf StatePort = PortState.NotScanning Then
+                If (OpenPort(strCOM)) = 1 Then StatePort = PortState.Scanning
             End If
             PortOnOff = StatePort
         Catch
@@ -75,8 +75,8 @@ Public Class clsLector
     Private Sub thrTask()
         Dim byteData(4) As Byte
         While 1
-            ' One byte is read per pass, and only while the state is 1.
-            If StatePort = 1 Then
+            ' One byte is read per pass, and only while scanning.
+            If StatePort = PortState.Scanning Then
                 ReadPort(1, byteData)
                 SetText(oEnc.GetString(byteData, 0, 1))
             End If
