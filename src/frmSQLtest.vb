@@ -102,7 +102,6 @@ Public Class frmSQLtest
     End Sub
 
     Private Sub mnuActLec_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuActLec.Click
-        Dim strName As String = ""
         Dim LocResult As Integer
         With Me.mnuActLec
             ' Any result other than Scanning or NotScanning leaves the menu and label unchanged.
