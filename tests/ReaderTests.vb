@@ -1,8 +1,9 @@
 Imports System.IO
 
 ''' <summary>
-''' Jobs 3, 4 and 5: the reader on COM1, here a FIFO in a working directory of the test's own that
-''' the serial-port stand-in reads, with the SQL Server stand-in answering.
+''' Activar/Desactivar Lector, scans and closing the window: the reader on COM1, here a FIFO in a
+''' working directory of the test's own that the serial-port stand-in reads, with the SQL Server
+''' stand-in answering.
 ''' </summary>
 <Collection("SQL Server")>
 Public Class ReaderTests

@@ -1,4 +1,4 @@
-''' <summary>Jobs 1 and 2 with the SQL Server stand-in answering.</summary>
+''' <summary>The start and Cambiar Servidor with the SQL Server stand-in answering.</summary>
 <Collection("SQL Server")>
 Public Class ServerTests
     <Fact>

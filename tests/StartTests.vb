@@ -1,4 +1,4 @@
-''' <summary>Job 1 with no SQL server: the start shows the error box, then the no-database icon.</summary>
+''' <summary>The start with no SQL server: shows the error box, then the no-database icon.</summary>
 Public Class StartTests
     <Fact>
     Public Sub StartWithoutServerShowsErrorThenNoDatabaseIcon()
